@@ -89,7 +89,7 @@ Module publicva
                                       {35000000, 39000000}, {40000000, 47000000}, {47000000, 52000000}, _
                                       {6600000, 8800000}}
     ''' <summary>
-    ''' These rows now equal RxFreqRang. Keep the two row counts equal if code walks both with one
+    ''' These rows equal RxFreqRang. Keep the two row counts equal if code walks both with one
     ''' index.
     ''' </summary>
     Public TxFreqRang(,) As UInt32 = {{13600000, 17400000}, {20000000, 26000000}, {30000000, 35000000}, _
@@ -175,7 +175,7 @@ Module publicva
     Public Const C_ChangeCOM_CNT As Integer = 100
 
     ''' <summary>
-    ''' Per the comment, this ranges from 0 to 23, one value per port.
+    ''' This ranges from 0 to 23, one value per port.
     ''' </summary>
     Public ChangeCOM_Count As UInt32 = 0 '0-23 Port0-Port23
     Public COM_SelectIndex As UInt32 = 0 '0-23 Port0-Port23

@@ -1,6 +1,6 @@
 ''' <summary>
-''' One test for each job of the shared state in publicva. They share one class, so they run one at
-''' a time and never see each other's changes to the module's fields half done.
+''' One test for each part of the shared state in publicva. They share one class, so they run one
+''' at a time and never see each other's changes to the module's fields half done.
 ''' </summary>
 Public Class PublicvaTests
 
